@@ -83,7 +83,7 @@ Public Class MacrosXML
 
     Sub New(ByVal xmlPath As String)
         ' xmlPath is a folder, and the file name is appended to it here.
-        macros_XMLPath = xmlPath & "\macros.xml"
+        macros_XMLPath = xmlPath & "\Macros.xml"
         macros_ds = New DataSet
         macros_dt = New DataTable
         macros_ds.ReadXml(macros_XMLPath)
