@@ -33,8 +33,8 @@ Module MainModule
                     If Not Directory.Exists(userDir & "\Old") Then
                         Directory.CreateDirectory(userDir & "\Old")
                     End If
-                    If File.Exists(userDir & "\Macros.xml") Then
-                        ' Replaces any earlier backup.
+                    If File.Exists(userDir & "\Macros.xml") AndAlso Not File.Exists(userDir & "\Old\Macros.xml") Then
+                        ' An earlier backup holds the old macros, so it is kept.
                         File.Copy(userDir & "\Macros.xml", userDir & "\Old\Macros.xml", True)
 
                     End If
