@@ -12,8 +12,9 @@ Module MainModule
         userDir_Main = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
 
         ' Split user profile path into main and sub, 
-        ' replacing the username with vbnullstring
-        Dim userDir_Split As String() = Regex.Split(userDir_Main, Environment.UserName)
+        ' replacing the profile folder name with vbnullstring
+        Dim userDir_Name As String = Path.GetFileName(System.Environment.GetFolderPath(Environment.SpecialFolder.UserProfile))
+        Dim userDir_Split As String() = New Regex(Regex.Escape(userDir_Name)).Split(userDir_Main, 2)
         userDir_Main = userDir_Split(0)
         userDir_Sub = userDir_Split(1)
 

@@ -17,8 +17,10 @@ Public Class MainModuleTests
 
         Dim start As New ProcessStartInfo("mono", """" & GetType(MacrosXML).Assembly.Location & """ named")
         start.UseShellExecute = False
+        ' The profile folder is not named as the user, and its name is part of "Local".
         start.EnvironmentVariables("USER") = "current"
-        start.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(users, "current", "AppData", "Local")
+        start.EnvironmentVariables("HOME") = Path.Combine(users, "al")
+        start.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(users, "al", "AppData", "Local")
         start.EnvironmentVariables("MONO_IOMAP") = "all"
         Using program As Process = Process.Start(start)
             program.WaitForExit()
