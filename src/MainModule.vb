@@ -7,7 +7,7 @@ Module MainModule
     Sub Main(ByVal args() As String)
         ' At least one argument is required: the name of the profile folder to convert without a
         ' backup.
-        Dim browseCommand As String = args(0)
+        Dim noBackupProfile As String = args(0)
         Dim userDir, userDir_Main, userDir_Sub As String
         userDir_Main = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
 
@@ -26,7 +26,7 @@ Module MainModule
             Try
                 ' This profile is not backed up, so its Old folder must already hold a macros
                 ' file.
-                If subDir.Name = browseCommand Then
+                If subDir.Name = noBackupProfile Then
                     ConvertMacros(userDir)
                     Continue For
                 End If
